@@ -1,0 +1,61 @@
+Imports System.Configuration
+Imports System.Globalization
+Imports MySql.Data.MySqlClient
+
+Namespace POSMySQL.POSControl
+
+    ' Database access of the pages: the connection named "POSMySQL" in Web.config.
+    Public Class CDBUtil
+
+        Public Function EstablishConnection() As MySqlConnection
+            Dim conn As New MySqlConnection(ConfigurationManager.ConnectionStrings("POSMySQL").ConnectionString)
+            conn.Open()
+            Return conn
+        End Function
+
+        Public Function List(ByVal sql As String, ByVal conn As MySqlConnection) As DataTable
+            Dim dt As New DataTable
+            Using adapter As New MySqlDataAdapter(sql, conn)
+                adapter.Fill(dt)
+            End Using
+            Return dt
+        End Function
+
+    End Class
+
+End Namespace
+
+Namespace POSMySQL.GlobalFunctions
+
+    ' The culture in which a page shows dates and numbers.
+    Public Class FormatClass
+        Public Property Culture As CultureInfo = New CultureInfo("en-US")
+    End Class
+
+    Public Class UtilityFunction
+
+        ' th-TH (Buddhist era) for LangID 1, en-US otherwise.
+        Public Sub FormatParam(ByVal formatObject As FormatClass, ByVal langID As Integer, ByVal objCnn As MySqlConnection)
+            If langID = 1 Then
+                Dim thai As New CultureInfo("th-TH")
+                thai.DateTimeFormat.Calendar = New ThaiBuddhistCalendar()
+                formatObject.Culture = thai
+            Else
+                formatObject.Culture = New CultureInfo("en-US")
+            End If
+        End Sub
+
+    End Class
+
+    Public Class MyDateTime
+
+        Public Function FormatDateTime(ByVal dateValue As Date, ByVal format As String, ByVal langId As Integer, ByVal objCnn As MySqlConnection) As String
+            Dim formatObject As New FormatClass
+            Dim utility As New UtilityFunction
+            utility.FormatParam(formatObject, langId, objCnn)
+            Return dateValue.ToString(format, formatObject.Culture)
+        End Function
+
+    End Class
+
+End Namespace
