@@ -1,5 +1,5 @@
-Imports System.Globalization
 Imports MySql.Data.MySqlClient
+Imports POSMySQL.GlobalFunctions
 Imports POSMySQL.POSControl
 
 Namespace ClsWebInventory
@@ -80,10 +80,6 @@ Namespace ClsWebInventory
         ' The lists of the date pickers: Value is the Gregorian number, Text is Thai for LangID 1, else English.
         Public Class DropDownListDate
 
-            Private Shared Function Culture(ByVal langID As Integer) As CultureInfo
-                Return CultureInfo.GetCultureInfo(If(langID = 1, "th-TH", "en-US"))
-            End Function
-
             ' This year and the yearsBack years before it; Thai texts count in the Buddhist era.
             Public Shared Function Year(ByVal langID As Integer, ByVal yearsBack As Integer) As List(Of DropDownListDate_Data)
                 Dim result As New List(Of DropDownListDate_Data)
@@ -95,8 +91,11 @@ Namespace ClsWebInventory
 
             Public Shared Function Month(ByVal langID As Integer) As List(Of DropDownListDate_Data)
                 Dim result As New List(Of DropDownListDate_Data)
+                Dim formatObject As New FormatClass
+                Dim utility As New UtilityFunction
+                utility.FormatParam(formatObject, langID, Nothing)
                 For m As Integer = 1 To 12
-                    result.Add(New DropDownListDate_Data With {.Value = m, .Text = Culture(langID).DateTimeFormat.GetMonthName(m)})
+                    result.Add(New DropDownListDate_Data With {.Value = m, .Text = formatObject.Culture.DateTimeFormat.GetMonthName(m)})
                 Next
                 Return result
             End Function

@@ -33,12 +33,16 @@ Namespace POSMySQL.GlobalFunctions
     End Class
 
     Public Class UtilityFunction
+        ' Mono's th-TH culture has no month names.
+        Private Shared ReadOnly ThaiMonths As String() = {"มกราคม", "กุมภาพันธ์", "มีนาคม", "เมษายน", "พฤษภาคม", "มิถุนายน",
+                                                          "กรกฎาคม", "สิงหาคม", "กันยายน", "ตุลาคม", "พฤศจิกายน", "ธันวาคม", ""}
 
-        ' th-TH (Buddhist era) for LangID 1, en-US otherwise.
+        ' th-TH (its calendar counts in the Buddhist era) for LangID 1, en-US otherwise.
         Public Sub FormatParam(ByVal formatObject As FormatClass, ByVal langID As Integer, ByVal objCnn As MySqlConnection)
             If langID = 1 Then
                 Dim thai As New CultureInfo("th-TH")
-                thai.DateTimeFormat.Calendar = New ThaiBuddhistCalendar()
+                thai.DateTimeFormat.MonthNames = ThaiMonths
+                thai.DateTimeFormat.MonthGenitiveNames = ThaiMonths
                 formatObject.Culture = thai
             Else
                 formatObject.Culture = New CultureInfo("en-US")
