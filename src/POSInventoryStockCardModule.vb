@@ -41,7 +41,7 @@ Namespace POSInventoryStockCardModule
 
                 Using cmd As New MySqlCommand("SELECT ProductLevelName FROM ProductLevel WHERE ProductLevelID IN (" & invParams & ") ORDER BY ProductLevelID", objCnn)
                     AddInventories(cmd, invIDs)
-                    groupOfInvName = String.Join(", ", Fill(cmd).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+                    groupOfInvName = String.Join(", ", CDBUtil.Fill(cmd).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
                 End Using
 
                 Dim materialFilter As String = " FROM Materials m JOIN MaterialDept md ON md.MaterialDeptID = m.MaterialDeptID " &
@@ -57,7 +57,7 @@ Namespace POSInventoryStockCardModule
                 Using cmd As New MySqlCommand("SELECT mg.MaterialGroupID, mg.MaterialGroupName, md.MaterialDeptID, md.MaterialDeptName, m.MaterialID, m.MaterialCode, m.MaterialName, m.UnitName" &
                                               materialFilter & " ORDER BY md.MaterialGroupID, md.MaterialDeptID, m.MaterialName", objCnn)
                     AddMaterialFilter(cmd, materialCode, materialGroupId, materialDeptId)
-                    materials = Fill(cmd)
+                    materials = CDBUtil.Fill(cmd)
                 End Using
 
                 ' The amounts of each material, document type and day up to dateTo.
@@ -70,7 +70,7 @@ Namespace POSInventoryStockCardModule
                     AddInventories(cmd, invIDs)
                     AddMaterialFilter(cmd, materialCode, materialGroupId, materialDeptId)
                     cmd.Parameters.AddWithValue("@dayAfterTo", dateTo.Date.AddDays(1))
-                    movements = Fill(cmd)
+                    movements = CDBUtil.Fill(cmd)
                 End Using
 
                 Dim lastGroup As Integer = -1
@@ -102,7 +102,7 @@ Namespace POSInventoryStockCardModule
                                               " JOIN Products p ON p.ProductID = pc.ProductID JOIN Materials m ON m.MaterialID = pc.MaterialID" &
                                               " WHERE p.Deleted = 0 AND m.MaterialCode = @code ORDER BY p.ProductCode", objCnn)
                     cmd.Parameters.AddWithValue("@code", materialCode)
-                    For Each row As DataRow In Fill(cmd).Rows
+                    For Each row As DataRow In CDBUtil.Fill(cmd).Rows
                         productList.Add(New ProductComponentDetail_Data With {.ProductCode = CStr(row("ProductCode")), .ProductName = CStr(row("ProductName")),
                                                                               .MaterialAmount = CDec(row("MaterialAmount")), .UnitName = CStr(row("UnitName"))})
                     Next
@@ -126,12 +126,15 @@ Namespace POSInventoryStockCardModule
                 Dim amounts As New Dictionary(Of String, Decimal) From {{"BeginStock", balance}}
                 For Each col As DataRow In dtColList.Rows
                     If IsDBNull(col("DocumentTypeID")) Then Continue For
+                    Dim name As String = CStr(col("ColumnName"))
                     Dim amount As Decimal = 0
                     For Each movement As DataRow In movements
                         If CDate(movement("DocDay")) = day AndAlso CInt(movement("DocumentTypeID")) = CInt(col("DocumentTypeID")) Then amount += CDec(movement("Amount"))
                     Next
-                    amounts(CStr(col("ColumnName"))) = amount
-                    summary(CStr(col("ColumnName"))) = If(summary.ContainsKey(CStr(col("ColumnName"))), summary(CStr(col("ColumnName"))), 0D) + amount
+                    Dim total As Decimal = 0
+                    summary.TryGetValue(name, total)
+                    summary(name) = total + amount
+                    amounts(name) = amount
                     balance += amount * CDec(col("MovementInStock"))
                 Next
                 amounts("EndStock") = balance
@@ -184,14 +187,6 @@ Namespace POSInventoryStockCardModule
             cmd.Parameters.AddWithValue("@group", materialGroupId)
             cmd.Parameters.AddWithValue("@dept", materialDeptId)
         End Sub
-
-        Private Shared Function Fill(ByVal cmd As MySqlCommand) As DataTable
-            Dim dt As New DataTable
-            Using adapter As New MySqlDataAdapter(cmd)
-                adapter.Fill(dt)
-            End Using
-            Return dt
-        End Function
 
     End Class
 

@@ -14,8 +14,15 @@ Namespace POSMySQL.POSControl
         End Function
 
         Public Function List(ByVal sql As String, ByVal conn As MySqlConnection) As DataTable
+            Using cmd As New MySqlCommand(sql, conn)
+                Return Fill(cmd)
+            End Using
+        End Function
+
+        ' The rows of a command, whose values are parameters.
+        Friend Shared Function Fill(ByVal cmd As MySqlCommand) As DataTable
             Dim dt As New DataTable
-            Using adapter As New MySqlDataAdapter(sql, conn)
+            Using adapter As New MySqlDataAdapter(cmd)
                 adapter.Fill(dt)
             End Using
             Return dt

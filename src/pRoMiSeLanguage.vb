@@ -10,7 +10,7 @@ Namespace pRoMiSeLanguage
 
         ' The texts of one page and section in one language, read from the XML file at langPath:
         ' <Page ID><Section ID><Text ID><Lang ID>text</Lang>. A text's ID is its position in the list;
-        ' textID -1 gives all texts of the section, any other ID that text alone.
+        ' textID -1 gives all texts of the section, any other ID only that text, at its position.
         Public Shared Function ListLangInfo(ByVal pageID As Integer, ByVal sectionID As Integer, ByVal textID As Integer, ByVal langID As Integer, ByVal langPath As String) As List(Of Language_Data)
             Dim result As New List(Of Language_Data)
             Dim doc As New XmlDocument
