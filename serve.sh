@@ -10,7 +10,9 @@ mkdir -p "$RUN/tmp"
 
 for name in nginx fastcgi; do
   if [ -f "$RUN/$name.pid" ]; then
-    kill "$(cat "$RUN/$name.pid")" 2>/dev/null || true
+    pid=$(cat "$RUN/$name.pid")
+    kill "$pid" 2>/dev/null || true
+    while kill -0 "$pid" 2>/dev/null; do sleep 0.2; done
     rm -f "$RUN/$name.pid"
   fi
 done
@@ -26,7 +28,6 @@ mariadb stockcard < db/schema.sql
 dotnet build src -nologo -v quiet
 
 export MONO_IOMAP=all
-sleep 1
 nohup fastcgi-mono-server4 /applications=/:"$ROOT/src" /socket=tcp:127.0.0.1:9000 > "$RUN/fastcgi.log" 2>&1 &
 echo $! > "$RUN/fastcgi.pid"
 nohup nginx -p "$RUN" -c "$ROOT/conf/nginx.conf" -g 'daemon off;' > "$RUN/nginx.log" 2>&1 &

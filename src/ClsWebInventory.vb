@@ -28,15 +28,17 @@ Namespace ClsWebInventory
 
         ' The inventory groups holding at least one not-deleted inventory that the role may use.
         Public Shared Function GetInventoryGroupFromMasterShopForStock(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer) As List(Of Shop_Data)
-            Return ListShops("SELECT DISTINCT g.InventoryGroupID, g.InventoryGroupName FROM InventoryGroup g " &
-                             "JOIN ProductLevel p ON p.InventoryGroupID = g.InventoryGroupID " &
-                             "JOIN StaffRoleInventory r ON r.ProductLevelID = p.ProductLevelID " &
-                             "WHERE p.Deleted = 0 AND r.StaffRoleID = @role ORDER BY g.InventoryGroupID", objCnn, staffRoleID, Nothing)
+            Using cmd As New MySqlCommand("SELECT DISTINCT g.InventoryGroupID, g.InventoryGroupName FROM InventoryGroup g " &
+                                          "JOIN ProductLevel p ON p.InventoryGroupID = g.InventoryGroupID " &
+                                          "JOIN StaffRoleInventory r ON r.ProductLevelID = p.ProductLevelID " &
+                                          "WHERE p.Deleted = 0 AND r.StaffRoleID = @role ORDER BY g.InventoryGroupID", objCnn)
+                Return ListShops(cmd, staffRoleID)
+            End Using
         End Function
 
         ' The role's not-deleted inventories in the groups of selInvGroupID ("1, 3"; "-1" matches none).
         Public Shared Function GetInventoryFromMasterShopForStock(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer, ByVal selInvGroupID As String) As List(Of Shop_Data)
-            Return ListInventories(objCnn, staffRoleID, selInvGroupID.Split(","c).Select(Function(id) CInt(id.Trim())).ToList())
+            Return ListInventories(objCnn, staffRoleID, selInvGroupID)
         End Function
 
         ' All the role's inventories, and the first one's ID ("" when there is none).
@@ -49,30 +51,24 @@ Namespace ClsWebInventory
             Return New PropertyValue_Data
         End Function
 
-        Private Shared Function ListInventories(ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer, ByVal groupIDs As List(Of Integer)) As List(Of Shop_Data)
-            Dim sql As String = "SELECT p.ProductLevelID, p.ProductLevelName FROM ProductLevel p " &
-                                "JOIN StaffRoleInventory r ON r.ProductLevelID = p.ProductLevelID " &
-                                "WHERE p.Deleted = 0 AND r.StaffRoleID = @role"
-            If groupIDs IsNot Nothing Then
-                sql &= " AND p.InventoryGroupID IN (" & String.Join(", ", groupIDs.Select(Function(id, i) "@g" & i)) & ")"
-            End If
-            Return ListShops(sql & " ORDER BY p.ProductLevelID", objCnn, staffRoleID, groupIDs)
+        ' The role's not-deleted inventories, in the groups of groupIDs unless it is Nothing.
+        Private Shared Function ListInventories(ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer, ByVal groupIDs As String) As List(Of Shop_Data)
+            Using cmd As New MySqlCommand("", objCnn)
+                cmd.CommandText = "SELECT p.ProductLevelID, p.ProductLevelName FROM ProductLevel p " &
+                                  "JOIN StaffRoleInventory r ON r.ProductLevelID = p.ProductLevelID WHERE p.Deleted = 0 AND r.StaffRoleID = @role" &
+                                  If(groupIDs Is Nothing, "", " AND p.InventoryGroupID IN (" & CDBUtil.IdParameters(cmd, "g", groupIDs) & ")") &
+                                  " ORDER BY p.ProductLevelID"
+                Return ListShops(cmd, staffRoleID)
+            End Using
         End Function
 
-        Private Shared Function ListShops(ByVal sql As String, ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer, ByVal groupIDs As List(Of Integer)) As List(Of Shop_Data)
+        Private Shared Function ListShops(ByVal cmd As MySqlCommand, ByVal staffRoleID As Integer) As List(Of Shop_Data)
             Dim result As New List(Of Shop_Data)
-            Using cmd As New MySqlCommand(sql, objCnn)
-                cmd.Parameters.AddWithValue("@role", staffRoleID)
-                If groupIDs IsNot Nothing Then
-                    For i As Integer = 0 To groupIDs.Count - 1
-                        cmd.Parameters.AddWithValue("@g" & i, groupIDs(i))
-                    Next
-                End If
-                Using reader As MySqlDataReader = cmd.ExecuteReader()
-                    While reader.Read()
-                        result.Add(New Shop_Data With {.ProductLevelID = reader.GetInt32(0), .ProductLevelName = reader.GetString(1)})
-                    End While
-                End Using
+            cmd.Parameters.AddWithValue("@role", staffRoleID)
+            Using reader As MySqlDataReader = cmd.ExecuteReader()
+                While reader.Read()
+                    result.Add(New Shop_Data With {.ProductLevelID = reader.GetInt32(0), .ProductLevelName = reader.GetString(1)})
+                End While
             End Using
             Return result
         End Function

@@ -36,11 +36,8 @@ Namespace POSInventoryStockCardModule
             Next
 
             Try
-                Dim invIDs As String() = groupOfInvId.Split(","c).Select(Function(id) CStr(CInt(id.Trim()))).ToArray()
-                Dim invParams As String = String.Join(", ", invIDs.Select(Function(id, i) "@inv" & i))
-
-                Using cmd As New MySqlCommand("SELECT ProductLevelName FROM ProductLevel WHERE ProductLevelID IN (" & invParams & ") ORDER BY ProductLevelID", objCnn)
-                    AddInventories(cmd, invIDs)
+                Using cmd As New MySqlCommand("", objCnn)
+                    cmd.CommandText = "SELECT ProductLevelName FROM ProductLevel WHERE ProductLevelID IN (" & CDBUtil.IdParameters(cmd, "inv", groupOfInvId) & ") ORDER BY ProductLevelID"
                     groupOfInvName = String.Join(", ", CDBUtil.Fill(cmd).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
                 End Using
 
@@ -62,12 +59,12 @@ Namespace POSInventoryStockCardModule
 
                 ' The amounts of each material, document type and day up to dateTo.
                 Dim movements As DataTable
-                Using cmd As New MySqlCommand("SELECT dd.MaterialID, d.DocumentTypeID, DATE(d.DocumentDate) AS DocDay, SUM(dd.MaterialAmount) AS Amount" &
-                                              " FROM Document d JOIN DocDetail dd ON dd.DocumentID = d.DocumentID" &
-                                              " WHERE d.ProductLevelID IN (" & invParams & ") AND d.DocumentDate < @dayAfterTo" &
-                                              " AND dd.MaterialID IN (SELECT m.MaterialID" & materialFilter & ")" &
-                                              " GROUP BY dd.MaterialID, d.DocumentTypeID, DATE(d.DocumentDate)", objCnn)
-                    AddInventories(cmd, invIDs)
+                Using cmd As New MySqlCommand("", objCnn)
+                    cmd.CommandText = "SELECT dd.MaterialID, d.DocumentTypeID, DATE(d.DocumentDate) AS DocDay, SUM(dd.MaterialAmount) AS Amount" &
+                                      " FROM Document d JOIN DocDetail dd ON dd.DocumentID = d.DocumentID" &
+                                      " WHERE d.ProductLevelID IN (" & CDBUtil.IdParameters(cmd, "inv", groupOfInvId) & ") AND d.DocumentDate < @dayAfterTo" &
+                                      " AND dd.MaterialID IN (SELECT m.MaterialID" & materialFilter & ")" &
+                                      " GROUP BY dd.MaterialID, d.DocumentTypeID, DATE(d.DocumentDate)"
                     AddMaterialFilter(cmd, materialCode, materialGroupId, materialDeptId)
                     cmd.Parameters.AddWithValue("@dayAfterTo", dateTo.Date.AddDays(1))
                     movements = CDBUtil.Fill(cmd)
@@ -174,12 +171,6 @@ Namespace POSInventoryStockCardModule
                 row(CStr(col("ColumnName"))) = amount
             Next
             result.Rows.Add(row)
-        End Sub
-
-        Private Shared Sub AddInventories(ByVal cmd As MySqlCommand, ByVal invIDs As String())
-            For i As Integer = 0 To invIDs.Length - 1
-                cmd.Parameters.AddWithValue("@inv" & i, CInt(invIDs(i)))
-            Next
         End Sub
 
         Private Shared Sub AddMaterialFilter(ByVal cmd As MySqlCommand, ByVal materialCode As String, ByVal materialGroupId As Integer, ByVal materialDeptId As Integer)

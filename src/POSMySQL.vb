@@ -19,6 +19,16 @@ Namespace POSMySQL.POSControl
             End Using
         End Function
 
+        ' Adds the IDs of a list such as "1, 3" to the command as parameters; returns their names for an IN (...).
+        Friend Shared Function IdParameters(ByVal cmd As MySqlCommand, ByVal prefix As String, ByVal ids As String) As String
+            Dim names As New List(Of String)
+            For Each id As String In ids.Split(","c)
+                names.Add("@" & prefix & names.Count)
+                cmd.Parameters.AddWithValue(names.Last(), CInt(id.Trim()))
+            Next
+            Return String.Join(", ", names)
+        End Function
+
         ' The rows of a command, whose values are parameters.
         Friend Shared Function Fill(ByVal cmd As MySqlCommand) As DataTable
             Dim dt As New DataTable

@@ -15,8 +15,9 @@ Public Class TestData
                 "INSERT INTO Materials VALUES (9141, 9131, 'TM-RICE', 'Test Rice', 'kg', 0), (9142, 9132, 'TM-FLOUR', 'Test Flour', 'bag', 0)," &
                 " (9143, 9133, 'TM-PORK', 'Test Pork', 'kg', 0), (9144, 9131, 'TM-OLD', 'Test Old Rice', 'kg', 1);" &
                 "INSERT INTO InventoryGroup VALUES (9101, 'TG Kitchen'), (9102, 'TG Bar'), (9103, 'TG Cellar');" &
-                "INSERT INTO ProductLevel VALUES (9111, 'TInv A', 9101, 0), (9112, 'TInv B', 9101, 0), (9113, 'TInv C', 9102, 0), (9114, 'TInv Gone', 9103, 1), (9115, 'TInv Other', 9103, 0);" &
-                "INSERT INTO StaffRoleInventory VALUES (9001, 9111), (9001, 9112), (9001, 9113), (9001, 9114), (9002, 9111), (9002, 9115);" &
+                "INSERT INTO ProductLevel VALUES (9111, 'TInv A', 9101, 0), (9112, 'TInv B', 9101, 0), (9113, 'TInv C', 9102, 0), (9114, 'TInv Gone', 9102, 1)," &
+                " (9115, 'TInv Other', 9103, 0), (9116, 'TInv Gone Too', 9103, 1);" &
+                "INSERT INTO StaffRoleInventory VALUES (9001, 9111), (9001, 9112), (9001, 9113), (9001, 9114), (9001, 9116), (9002, 9111), (9002, 9115);" &
                 "INSERT INTO Products VALUES (9151, 'TP-1', 'Fried rice', 0), (9152, 'TP-2', 'Old dish', 1), (9153, 'TP-3', 'Bread', 0);" &
                 "INSERT INTO ProductComponent VALUES (9151, 9141, 0.25), (9152, 9141, 1), (9153, 9142, 0.5);" &
                 "INSERT INTO Document VALUES" &
