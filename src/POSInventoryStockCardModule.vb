@@ -112,9 +112,15 @@ Namespace POSInventoryStockCardModule
         ' One row a day from dateFrom to dateTo, then the summary row of the period.
         Private Shared Sub AddMaterialDays(ByVal result As DataTable, ByVal dtColList As DataTable, ByVal material As DataRow, ByVal movements As DataRow(), ByVal dateFrom As Date, ByVal dateTo As Date)
             Dim materialID As Integer = CInt(material("MaterialID"))
+            ' The balance brought forward from before dateFrom, and the amount of each later day and document type.
             Dim balance As Decimal = 0
+            Dim byDayAndType As New Dictionary(Of (Date, Integer), Decimal)
             For Each movement As DataRow In movements
-                If CDate(movement("DocDay")) < dateFrom Then balance += CDec(movement("Amount")) * Sign(dtColList, movement("DocumentTypeID"))
+                If CDate(movement("DocDay")) < dateFrom Then
+                    balance += CDec(movement("Amount")) * Sign(dtColList, movement("DocumentTypeID"))
+                Else
+                    byDayAndType((CDate(movement("DocDay")), CInt(movement("DocumentTypeID")))) = CDec(movement("Amount"))
+                End If
             Next
             Dim summary As New Dictionary(Of String, Decimal) From {{"BeginStock", balance}}
 
@@ -125,9 +131,7 @@ Namespace POSInventoryStockCardModule
                     If IsDBNull(col("DocumentTypeID")) Then Continue For
                     Dim name As String = CStr(col("ColumnName"))
                     Dim amount As Decimal = 0
-                    For Each movement As DataRow In movements
-                        If CDate(movement("DocDay")) = day AndAlso CInt(movement("DocumentTypeID")) = CInt(col("DocumentTypeID")) Then amount += CDec(movement("Amount"))
-                    Next
+                    byDayAndType.TryGetValue((day, CInt(col("DocumentTypeID"))), amount)
                     Dim total As Decimal = 0
                     summary.TryGetValue(name, total)
                     summary(name) = total + amount
