@@ -509,7 +509,7 @@ Public Class Inventory_Stock
 
         sb.Append("<th  style=""width:8%;"">" & lh3.Text & "</th>")
         sb.Append("</tr>")
-        sb.Append("<thead>")
+        sb.Append("</thead>")
 
         sb.Append("<tbody>")
 
@@ -667,7 +667,7 @@ Public Class Inventory_Stock
         sb.Append("<th nowrap=""nowrap"" style=""width:15%;"">" & lh2.Text & "</th>")
         sb.Append("<th nowrap=""nowrap"" style=""width:15%;"">" & lh3.Text & "</th>")
         sb.Append("</tr>")
-        sb.Append("<thead>")
+        sb.Append("</thead>")
         sb.Append("<tbody>")
         sb.Append("</tbody>")
         sb.Append("<tfoot>")
@@ -751,10 +751,13 @@ Public Class Inventory_Stock
 
                 Dim productList As New List(Of ProductComponentDetail_Data)
                 StockCardModule.ListProductDataUseSelectedMaterial(objDB, objCnn, groupOfInvId, materialCode, dateFrom, dateTo, sessionId, 2, productList, sesData_StockCardResult)
+                If sesData_StockCardResult <> "" Then Throw New Exception(sesData_StockCardResult)
 
                 PrepareColumns(productList, dtColList, dtDetail, langId, groupOfInvId, groupOfInvName, dateFrom, dateTo, materialGroupId, materialDeptId, materialCode, sesData_StockCardResult, 0)
 
             Catch ex As Exception
+                msgResponse.Text = ex.Message
+                Exit Sub
             End Try
         End If
 
