@@ -70,6 +70,7 @@ Namespace POSInventoryStockCardModule
                     movements = CDBUtil.Fill(cmd)
                 End Using
 
+                Dim movementsOfMaterial As ILookup(Of Integer, DataRow) = movements.Rows.Cast(Of DataRow)().ToLookup(Function(r) CInt(r("MaterialID")))
                 Dim lastGroup As Integer = -1
                 Dim lastDept As Integer = -1
                 For Each material As DataRow In materials.Rows
@@ -82,7 +83,7 @@ Namespace POSInventoryStockCardModule
                         lastDept = CInt(material("MaterialDeptID"))
                         AddRow(result, dtColList, material, lastDept, -1, 0, Nothing)
                     End If
-                    AddMaterialDays(result, dtColList, material, movements.Select("MaterialID = " & CInt(material("MaterialID"))), dateFrom.Date, dateTo.Date)
+                    AddMaterialDays(result, dtColList, material, movementsOfMaterial(CInt(material("MaterialID"))), dateFrom.Date, dateTo.Date)
                 Next
             Catch ex As Exception
                 msgResult = ex.Message
@@ -110,7 +111,7 @@ Namespace POSInventoryStockCardModule
         End Sub
 
         ' One row a day from dateFrom to dateTo, then the summary row of the period.
-        Private Shared Sub AddMaterialDays(ByVal result As DataTable, ByVal dtColList As DataTable, ByVal material As DataRow, ByVal movements As DataRow(), ByVal dateFrom As Date, ByVal dateTo As Date)
+        Private Shared Sub AddMaterialDays(ByVal result As DataTable, ByVal dtColList As DataTable, ByVal material As DataRow, ByVal movements As IEnumerable(Of DataRow), ByVal dateFrom As Date, ByVal dateTo As Date)
             Dim materialID As Integer = CInt(material("MaterialID"))
             ' The balance brought forward from before dateFrom, and the amount of each later day and document type.
             Dim balance As Decimal = 0
