@@ -28,7 +28,7 @@ Public Class Inventory_Stock
     Private docData As Document_Data
     Private xUtilsFunc As New UtilityFunction
     Private formatObject As New FormatClass()
-    Private Zero As Decimal = CDec(0)
+    Private Zero As Decimal = 0
     Private objInv As POSInventoryPOROModule.POSInventoryPOROModule
     Private InvC As CultureInfo
     Private InvId As Integer = 1
@@ -503,7 +503,7 @@ Public Class Inventory_Stock
         End If
 
         For i = 0 To dtStockColumns.Rows.Count - 1
-            sb.Append("<th style=""width:5%;"">" & dtStockColumns.Rows(i)("" & fieldOrderBy & "") & "</th>")
+            sb.Append("<th style=""width:5%;"">" & dtStockColumns.Rows(i)(fieldOrderBy) & "</th>")
             c = c + 1
         Next
 
@@ -515,19 +515,19 @@ Public Class Inventory_Stock
 
         rowTotalItem = dtStockData.Rows.Count
 
-        rowPage = Convert.ToDouble(String.Format("{0:N}", Math.Ceiling(CInt(rowTotalItem) / CInt(stopCount))))
+        rowPage = Math.Ceiling(rowTotalItem / stopCount)
 
         If gotoPage > rowPage Then
             gotoPage = rowPage
-            startPage = (rowPage - 1) * (Convert.ToInt32(stopCount))
+            startPage = (rowPage - 1) * stopCount
         Else
-            startPage = (gotoPage - 1) * (Convert.ToInt32(stopCount))
+            startPage = (gotoPage - 1) * stopCount
         End If
 
         If gotoPage = rowPage Then
-            stopPage = Convert.ToInt32(rowTotalItem) - 1
+            stopPage = rowTotalItem - 1
         Else
-            stopPage = startPage + (Convert.ToInt32(stopCount) - 1)
+            stopPage = startPage + (stopCount - 1)
         End If
         Dim iRowNumber As Integer = 0
         Dim docMonthNameY1 As Integer = -1
@@ -568,7 +568,7 @@ Public Class Inventory_Stock
                         End If
                         sb.Append("<td style=""text-align:left;"">" & dtStockData.Rows(i)("MaterialName").ToString().Replace("""", "") & "</td>")
                         For colIdx As Integer = 0 To dtStockColumns.Rows.Count - 1
-                            sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)("" & fieldOrderBy & "") & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
+                            sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)(fieldOrderBy) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
                         Next
                     End If
 
@@ -588,7 +588,7 @@ Public Class Inventory_Stock
                                 sb.Append("<td style=""text-align:center;"">" & docMonthNameY2 & "</td>")
 
                                 For colIdx As Integer = 0 To dtStockColumns.Rows.Count - 1
-                                    sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)("" & fieldOrderBy & "") & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
+                                    sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)(fieldOrderBy) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
                                 Next
                             Case Else
                                 If docMonthNameY1 <> dtStockData.Rows(i)("MaterialID") Then
@@ -610,7 +610,7 @@ Public Class Inventory_Stock
                                 sb.Append("<td style=""text-align:center;"">" & docMonthNameY2 & "</td>")
 
                                 For colIdx As Integer = 0 To dtStockColumns.Rows.Count - 1
-                                    sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)("" & fieldOrderBy & "") & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
+                                    sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)(fieldOrderBy) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
                                 Next
                         End Select
 
@@ -767,7 +767,7 @@ Public Class Inventory_Stock
         context.Response.Charset = "utf-8"
         context.Response.ContentEncoding = Encoding.GetEncoding("utf-8")
         context.Response.AppendHeader("Content-Disposition", "attachment; filename=" & fileName & ".xls")
-        context.Response.Write(sesData_StockCardResult.ToString())
+        context.Response.Write(sesData_StockCardResult)
         context.Response.End()
 
     End Sub
