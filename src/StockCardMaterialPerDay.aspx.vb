@@ -420,7 +420,7 @@ Public Class Inventory_Stock
         Dim stopCount As Integer = 15000
         Dim dataMaterialProduct As ProductComponentDetail_Data
         Dim sb As StringBuilder
-        Dim docMonthNameY2 As String
+        Dim displayText As String
         Dim DocDate As Date
 
         Dim rowTotalItem As Integer = 0
@@ -428,15 +428,15 @@ Public Class Inventory_Stock
         Dim startPage As Integer = 0
         Dim stopPage As Integer = 0
         Dim defaultRowPage As String = ""
-        Dim fieldOrderBy As String = ""
+        Dim headerField As String = ""
         Dim linkForPopupOrder As String = ""
         Dim PageMasterDetail As Boolean = False
         sb = New StringBuilder
 
         If langId = 1 Then
-            fieldOrderBy = "ColumnGroupName"
+            headerField = "ColumnGroupName"
         Else
-            fieldOrderBy = "GroupHeader"
+            headerField = "GroupHeader"
         End If
 
         If Not PageMasterDetail = True Then
@@ -503,7 +503,7 @@ Public Class Inventory_Stock
         End If
 
         For i = 0 To dtStockColumns.Rows.Count - 1
-            sb.Append("<th style=""width:5%;"">" & dtStockColumns.Rows(i)(fieldOrderBy) & "</th>")
+            sb.Append("<th style=""width:5%;"">" & dtStockColumns.Rows(i)(headerField) & "</th>")
             c = c + 1
         Next
 
@@ -530,7 +530,7 @@ Public Class Inventory_Stock
             stopPage = startPage + (stopCount - 1)
         End If
         Dim iRowNumber As Integer = 0
-        Dim docMonthNameY1 As Integer = -1
+        Dim lastMaterialID As Integer = -1
         Dim materialTitle As String = ""
 
         If dtStockData.Rows.Count > 0 Then
@@ -568,7 +568,7 @@ Public Class Inventory_Stock
                         End If
                         sb.Append("<td style=""text-align:left;"">" & dtStockData.Rows(i)("MaterialName").ToString().Replace("""", "") & "</td>")
                         For colIdx As Integer = 0 To dtStockColumns.Rows.Count - 1
-                            sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)(fieldOrderBy) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
+                            sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)(headerField) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
                         Next
                     End If
 
@@ -584,33 +584,33 @@ Public Class Inventory_Stock
                             Case 0
 
                             Case 99
-                                docMonthNameY2 = lblSummary.Text
-                                sb.Append("<td style=""text-align:center;"">" & docMonthNameY2 & "</td>")
+                                displayText = lblSummary.Text
+                                sb.Append("<td style=""text-align:center;"">" & displayText & "</td>")
 
                                 For colIdx As Integer = 0 To dtStockColumns.Rows.Count - 1
-                                    sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)(fieldOrderBy) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
+                                    sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)(headerField) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
                                 Next
                             Case Else
-                                If docMonthNameY1 <> dtStockData.Rows(i)("MaterialID") Then
-                                    docMonthNameY2 = dtStockData.Rows(i)("MaterialCode") & " : " & dtStockData.Rows(i)("MaterialName")
+                                If lastMaterialID <> dtStockData.Rows(i)("MaterialID") Then
+                                    displayText = dtStockData.Rows(i)("MaterialCode") & " : " & dtStockData.Rows(i)("MaterialName")
                                     '--- Summary ---
-                                    sb.Append("<td style=""text-align:left;"" colspan=""" & c + 2 & """><b>" & docMonthNameY2 & "</b></td></tr>")
+                                    sb.Append("<td style=""text-align:left;"" colspan=""" & c + 2 & """><b>" & displayText & "</b></td></tr>")
                                     sb.Append("<tr>")
-                                    docMonthNameY1 = dtStockData.Rows(i)("MaterialID")
-                                    materialTitle = docMonthNameY2
+                                    lastMaterialID = dtStockData.Rows(i)("MaterialID")
+                                    materialTitle = displayText
                                 End If
 
                                 Try
                                     DocDate = New Date(dtStockData.Rows(i)("DocumentYear"), dtStockData.Rows(i)("DocumentMonth"), dtStockData.Rows(i)("DocumentDay"))
-                                    docMonthNameY2 = Format(DocDate, "dd MMMM yyyy")
+                                    displayText = Format(DocDate, "dd MMMM yyyy")
                                 Catch ex As Exception
-                                    docMonthNameY2 = ""
+                                    displayText = ""
                                 End Try
                                 '--- Detail ---
-                                sb.Append("<td style=""text-align:center;"">" & docMonthNameY2 & "</td>")
+                                sb.Append("<td style=""text-align:center;"">" & displayText & "</td>")
 
                                 For colIdx As Integer = 0 To dtStockColumns.Rows.Count - 1
-                                    sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)(fieldOrderBy) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
+                                    sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(colIdx)(headerField) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(colIdx)("ColumnName")) & "</td>")
                                 Next
                         End Select
 
@@ -642,10 +642,10 @@ Public Class Inventory_Stock
         Dim langPath As String = Request.PhysicalApplicationPath & "\Resources\" & langFileName
         ListLangData = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10012, 2, -1, langId, langPath)
 
-        docMonthNameY2 = ListLangData(21).Lang & " " & materialTitle & " " & ListLangData(22).Lang & " " & fm.FormatDateTime(dateFrom, "dd MMMM yyyy", langId, objCnn) _
+        displayText = ListLangData(21).Lang & " " & materialTitle & " " & ListLangData(22).Lang & " " & fm.FormatDateTime(dateFrom, "dd MMMM yyyy", langId, objCnn) _
                          & " " & ListLangData(23).Lang & " " & fm.FormatDateTime(dateTo, "dd MMMM yyyy", langId, objCnn) & " " & ListLangData(24).Lang & " " & groupOfInvName
 
-        ResultSearchText.InnerHtml = "<b>" & docMonthNameY2 & "</b>"
+        ResultSearchText.InnerHtml = "<b>" & displayText & "</b>"
 
         lblCreateReportDate.Text = ListLangData(25).Lang & " " & Format(Now, "dd/MM/yyyy HH:mm:ss")
 
@@ -866,7 +866,7 @@ Public Class Inventory_Stock
 
     Private Sub LoadInventoryIntoCombo(ByVal selInvGroupID As String)
         Dim dataList As New Generic.List(Of Shop_Data)
-        Dim selInvEt As Boolean
+        Dim invSelected As Boolean
         Dim i As Integer
         Dim j, totalLenInv, totalCheckedInv As Integer
         Dim selectedINVId_Array(-1) As Integer
@@ -893,16 +893,16 @@ Public Class Inventory_Stock
                 Dim inventory_Item As New ListItem
                 inventory_Item.Text = dataList.Item(i).ProductLevelName
                 inventory_Item.Value = dataList.Item(i).ProductLevelID
-                selInvEt = False
+                invSelected = False
                 For j = 0 To selectedINVId_Array.Length - 1
                     If dataList.Item(i).ProductLevelID = selectedINVId_Array(j) Then
-                        selInvEt = True
+                        invSelected = True
                         totalCheckedInv += 1
                         Exit For
                     End If
                 Next
 
-                inventory_Item.Selected = selInvEt
+                inventory_Item.Selected = invSelected
                 chkbInventory.Items.Add(inventory_Item)
             Next
 
